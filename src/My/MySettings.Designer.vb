@@ -63,5 +63,27 @@ Namespace My
                 Return CType(Me("DetailConnectionString1"),String)
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("ftp.partner.example")>  _
+        Public ReadOnly Property FtpServer() As String
+            Get
+                Return CType(Me("FtpServer"),String)
+            End Get
+        End Property
     End Class
+    
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>  _
+    Friend Module MySettingsProperty
+        
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
+        Friend ReadOnly Property Settings() As Global.extEDI.My.MySettings
+            Get
+                Return Global.extEDI.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace
