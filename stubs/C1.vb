@@ -1,19 +1,18 @@
-' Stand-in for the ComponentOne controls of the host's forms: the grid, on DataGridView, with
-' C1FlexGrid's indexing (row 0 is the fixed header row, column 0 the row headers), and plain
-' containers for the sizer and the status bar.
+' Stand-in for ComponentOne's controls: the grid on DataGridView, indexed as C1FlexGrid (row 0 is
+' the fixed header row, column 0 the row headers), and plain containers for sizer and status bar.
 Imports System.ComponentModel
 Imports System.Windows.Forms
 
 Namespace C1.Win.C1FlexGrid
     Public Enum TreeStyleFlags
-        None = 0
+        None
     End Enum
 
     Public Class C1FlexGrid
         Inherits DataGridView
 
-        Public Shadows ReadOnly Rows As New RowCollection(Me)
-        Public ReadOnly Tree As New GridTree
+        Public Shadows Rows As New RowCollection With {.grid = Me}
+        Public Tree As New GridTree
 
         Public Sub New()
             AllowUserToAddRows = False
@@ -30,7 +29,6 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
-        ''' <summary>The current row, or 0 when there is none.</summary>
         Public ReadOnly Property Row As Integer
             Get
                 Return CurrentCellAddress.Y + 1
@@ -39,13 +37,8 @@ Namespace C1.Win.C1FlexGrid
     End Class
 
     Public Class RowCollection
-        Private ReadOnly grid As DataGridView
+        Friend grid As DataGridView
 
-        Public Sub New(ByVal grid As DataGridView)
-            Me.grid = grid
-        End Sub
-
-        ''' <summary>The rows, the fixed header row included.</summary>
         Public Property Count As Integer
             Get
                 Return grid.RowCount + 1
@@ -55,10 +48,7 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
-        Public Property DefaultSize As Integer
-            Get
-                Return grid.RowTemplate.Height
-            End Get
+        Public WriteOnly Property DefaultSize As Integer
             Set(ByVal value As Integer)
                 grid.RowTemplate.Height = value
             End Set
@@ -66,8 +56,7 @@ Namespace C1.Win.C1FlexGrid
     End Class
 
     Public Class GridTree
-        Public Column As Integer
-        Public Style As TreeStyleFlags
+        Public Column As Integer, Style As TreeStyleFlags
     End Class
 End Namespace
 

@@ -2,26 +2,20 @@
 ' line and shows its menu entries as buttons, and the host types that extEDI calls.
 Imports System.Configuration
 Imports System.Drawing
-Imports System.Reflection
 Imports System.Windows.Forms
 
 Namespace Syvoza
     Module Program
         Sub Main(ByVal args As String())
-            Dim t As Type = Assembly.LoadFrom(args(0)).GetType("extEDI.frmDetail", True)
+            Dim t As Type = Reflection.Assembly.LoadFrom(args(0)).GetType("extEDI.frmDetail", True)
             t.GetMethod("InitModule").Invoke(Nothing, Nothing)
             Dim menu As Object() = {New ArrayList}
             t.GetMethod("AddMenuItems").Invoke(Nothing, menu)
 
+            Dim host As New Form With {.Text = "Syvoza", .Width = 480, .Height = 140}
             Dim ribbon As New FlowLayoutPanel With {.Dock = DockStyle.Fill}
             Dim tip As New ToolTip
-            For Each m As slBase.extDefs.cMenuDest In CType(menu(0), ArrayList)
-                Dim group As Control = ribbon.Controls(m.tab & "/" & m.group)
-                If group Is Nothing Then
-                    group = New GroupBox With {.Name = m.tab & "/" & m.group, .Text = m.group, .AutoSize = True}
-                    group.Controls.Add(New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoSize = True})
-                    ribbon.Controls.Add(group)
-                End If
+            For Each m As slBase.extDefs.cMenuDest In menu(0)
                 Dim b As New Button With {.Text = m.name, .Image = m.image, .TextImageRelation = TextImageRelation.ImageAboveText, .AutoSize = True}
                 tip.SetToolTip(b, m.tooltip)
                 Dim command As String = m.command
@@ -32,9 +26,8 @@ Namespace Syvoza
                                             t.GetMethod(command).Invoke(Nothing, Nothing)
                                         End If
                                     End Sub
-                group.Controls(0).Controls.Add(b)
+                ribbon.Controls.Add(b)
             Next
-            Dim host As New Form With {.Text = "Syvoza", .Width = 480, .Height = 180}
             host.Controls.Add(ribbon)
             Application.Run(host)
         End Sub
@@ -46,10 +39,7 @@ Namespace Syvoza.slTools
         OK = MessageBoxButtons.OK
     End Enum
 
-    ''' <summary>
-    ''' The host's message box. A test sets Silent so that no box waits for a click; LastText keeps
-    ''' the text last shown.
-    ''' </summary>
+    ''' <summary>Silent: set by a test, so that no box waits for a click. LastText: the text last shown.</summary>
     Public Class SyvozaMessage
         Public Shared Silent As Boolean
         Public Shared LastText As String
@@ -60,7 +50,7 @@ Namespace Syvoza.slTools
 
         Public Shared Sub Show(ByVal text As String, ByVal details As String, ByVal caption As String)
             LastText = text
-            If Not Silent Then MessageBox.Show(text & Environment.NewLine & details, caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If Not Silent Then MessageBox.Show(text & vbCrLf & details, caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Sub
 
         Public Shared Sub Show(ByVal text As String, ByVal caption As String, ByVal buttons As SyvozaMessageBoxButtons, ByVal icon As MessageBoxIcon)
@@ -70,7 +60,6 @@ Namespace Syvoza.slTools
     End Class
 
     Public Class cTools
-        ''' <summary>-1 for a negative value, 1 otherwise.</summary>
         Public Shared Function SignPos(ByVal value As Double) As Integer
             Return If(value < 0, -1, 1)
         End Function
@@ -79,21 +68,13 @@ End Namespace
 
 Namespace Syvoza.slConnect.defs
     Public Module gDBConfigMgr
-        ''' <summary>The connection string "Detail" of the exe's config.</summary>
-        Public ReadOnly Property cxString As String
-            Get
-                Return ConfigurationManager.ConnectionStrings("Detail").ConnectionString
-            End Get
-        End Property
+        Public ReadOnly cxString As String = ConfigurationManager.ConnectionStrings("Detail").ConnectionString
     End Module
 End Namespace
 
 Namespace Syvoza.slBase.extDefs
-    ''' <summary>A button that a module asks for in a group of a ribbon tab.</summary>
     Public Class cMenuDest
-        Public ReadOnly tab, group, name, command As String
-        Public ReadOnly image As Image
-        Public ReadOnly tooltip As String
+        Public tab, group, name, command As String, image As Image, tooltip As String
 
         Public Sub New(ByVal tab As String, ByVal group As String, ByVal name As String, ByVal command As String, ByVal image As Image, ByVal tooltip As String)
             Me.tab = tab : Me.group = group : Me.name = name : Me.command = command : Me.image = image : Me.tooltip = tooltip

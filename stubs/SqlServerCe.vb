@@ -1,5 +1,5 @@
 ' Stand-in for SQL Server Compact 3.5's ADO.NET provider, as LINQ to SQL and the host use it:
-' every call is handed on to SQLite (Mono.Data.Sqlite), whose SQL it rewrites where SQLite needs.
+' a proxy hands every call of a connection, command or reader on to SQLite (Mono.Data.Sqlite).
 Imports System.Data.Common
 Imports System.Reflection
 Imports System.Runtime.Remoting.Messaging
@@ -25,7 +25,6 @@ Namespace System.Data.SqlServerCe
         Inherits DbDataReader
     End Class
 
-    ''' <summary>Stands for a connection, command or data reader of SQLite under SQL Server Compact's types.</summary>
     Friend Class SqlCeProxy
         Inherits RealProxy
 

@@ -2,7 +2,6 @@
 Imports System.Data.Common
 Imports System.Drawing
 Imports System.Windows.Forms
-Imports C1.Win.C1FlexGrid
 
 Namespace Syvoza.slCaisse
     Public Class frmCaisseStat
@@ -12,7 +11,7 @@ Namespace Syvoza.slCaisse
         Public WithEvents C1StatusBar1 As New C1.Win.C1Ribbon.C1StatusBar With {.Dock = DockStyle.Bottom, .Height = 22}
         Public WithEvents elemSel As New elemPeriode With {.Location = New Point(11, 8), .Size = New Size(256, 45)}
         Public WithEvents gbResult As New GroupBox With {.Text = "Caisses"}
-        Public WithEvents fgResult As New C1FlexGrid With {.Dock = DockStyle.Fill}
+        Public WithEvents fgResult As New C1.Win.C1FlexGrid.C1FlexGrid With {.Dock = DockStyle.Fill}
         Public WithEvents btSearch As New Button With {.Text = "Rechercher", .Location = New Point(280, 12), .Size = New Size(120, 31)}
         Public WithEvents btPrint As New Button With {.Text = "Imprimer", .Location = New Point(280, 59), .Size = New Size(120, 31)}
         Public WithEvents btClose As New Button With {.Text = "Fermer", .Location = New Point(280, 246), .Size = New Size(120, 31)}
@@ -36,12 +35,11 @@ Namespace Syvoza.slCaisse
                 cx.ConnectionString = slConnect.defs.gDBConfigMgr.cxString
                 cx.Open()
                 Dim cmd As DbCommand = cx.CreateCommand()
-                cmd.CommandText = "SELECT date, idMag, (SELECT COUNT(*) FROM Ticket WHERE idCaisse = Caisse.id), id FROM Caisse WHERE date >= @du AND date < @au ORDER BY date, id"
-                For Each p As KeyValuePair(Of String, Date) In {New KeyValuePair(Of String, Date)("@du", elemSel.dtFrom.Value), New KeyValuePair(Of String, Date)("@au", elemSel.dtTo.Value.AddDays(1))}
-                    Dim param As DbParameter = cmd.CreateParameter()
-                    param.ParameterName = p.Key
-                    param.Value = p.Value.ToString("yyyy-MM-dd")
-                    cmd.Parameters.Add(param)
+                cmd.CommandText = "SELECT date, idMag, (SELECT COUNT(*) FROM Ticket WHERE idCaisse = Caisse.id), id FROM Caisse WHERE date >= ? AND date < ? ORDER BY date, id"
+                For Each day As Date In {elemSel.dtFrom.Value, elemSel.dtTo.Value.AddDays(1)}
+                    Dim p As DbParameter = cmd.CreateParameter()
+                    p.Value = day.ToString("yyyy-MM-dd")
+                    cmd.Parameters.Add(p)
                 Next
                 Using r As DbDataReader = cmd.ExecuteReader()
                     While r.Read()
@@ -62,11 +60,11 @@ Namespace Syvoza.slCaisse
         End Sub
     End Class
 
-    ''' <summary>The period chosen: from dtFrom to dtTo, both days included.</summary>
+    ''' <summary>The period: from dtFrom to dtTo, both days included.</summary>
     Public Class elemPeriode
         Inherits FlowLayoutPanel
-        Public ReadOnly dtFrom As New DateTimePicker With {.Format = DateTimePickerFormat.Short, .Width = 110}
-        Public ReadOnly dtTo As New DateTimePicker With {.Format = DateTimePickerFormat.Short, .Width = 110}
+        Public dtFrom As New DateTimePicker With {.Format = DateTimePickerFormat.Short, .Width = 110}
+        Public dtTo As New DateTimePicker With {.Format = DateTimePickerFormat.Short, .Width = 110}
 
         Public Sub New()
             Controls.AddRange({dtFrom, dtTo})

@@ -74,12 +74,8 @@ Namespace My
         End Property
     End Class
     
-    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
-     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>  _
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()>  _
     Friend Module MySettingsProperty
-        
-        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
         Friend ReadOnly Property Settings() As Global.extEDI.My.MySettings
             Get
                 Return Global.extEDI.My.MySettings.Default
