@@ -76,7 +76,7 @@ Class cCaisseExport
 
         Using ftpClient As New FTPConnection
 
-            ftpClient.ServerAddress = "ftp.partner.example"
+            ftpClient.ServerAddress = My.Settings.FtpServer
             ftpClient.ServerPort = 21
             ftpClient.UserName = userName
             ftpClient.Password = password
