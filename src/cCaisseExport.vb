@@ -2,7 +2,7 @@ Imports System.Text
 Imports System.Data.Linq
 Imports System.Data.Linq.Mapping
 Imports System.Data.Linq.SqlClient
-Imports system.Data.Common.DbConnection
+Imports System.Data.Common.DbConnection
 Imports System.Windows.Forms
 Imports EnterpriseDT.Net.Ftp
 Imports Syvoza
@@ -63,7 +63,7 @@ Class cCaisseExport
 
             ' The relative path puts the file in the working directory. A second export for the
             ' same store and day overwrites it.
-            Dim fichier As String = String.Format("SLSRPT_{0}_{1:yyyyMMdd}.csv", cReq.idMag, (cReq.date))
+            Dim fichier As String = String.Format("SLSRPT_{0}_{1:yyyyMMdd}.csv", cReq.idMag, cReq.date)
             ' Encoding.ASCII turns any non-ASCII character into "?".
             My.Computer.FileSystem.WriteAllText(fichier, s.ToString(), False, System.Text.Encoding.ASCII)
 
@@ -111,7 +111,7 @@ Public Class dcCaisseDataContext
     Private Shared mappingSource As System.Data.Linq.Mapping.MappingSource = New System.Data.Linq.Mapping.AttributeMappingSource()
 
     Public Sub New()
-        MyBase.New((My.MySettings.Default.DetailConnectionString1), mappingSource)
+        MyBase.New(My.MySettings.Default.DetailConnectionString1, mappingSource)
     End Sub
 
     Public Sub New(ByVal connection As String)
